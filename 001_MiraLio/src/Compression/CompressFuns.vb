@@ -36,7 +36,7 @@ Read:
 Password:
             If Not d = "" Then
 Crypt:
-                o = j.ae.aom(o, d)
+                o = EnCryptFunctions.ZendariaEncrypt(o, d)
             End If
 ReturnFinal:
             e = o
@@ -86,7 +86,7 @@ Encrypted:
             ' data.
             If Not d = "" Then
 Decrypt:
-                o = j.ae.aoo(o, d)
+                o = EnCryptFunctions.ZendariaDecrypt(o, d)
             End If
 ToStream:
             as1 = New MemoryStream(o)
@@ -222,7 +222,7 @@ CmP:
 Low:
             If Not Passwd = "" Then
 Compress:
-                b = j.ae.aom(b, Passwd)
+                b = EnCryptFunctions.ZendariaEncrypt(b, Passwd)
             End If
         Catch ex As Exception
 
@@ -248,7 +248,7 @@ ChkS:
 Low:
             If Not Passwd = "" Then
 Decrypt:
-                str = j.ae.aoo(str, Passwd)
+                str = EnCryptFunctions.ZendariaDecrypt(str, Passwd)
             End If
 CmP:
             str = DecompressByte(str, "")

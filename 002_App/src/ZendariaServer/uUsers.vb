@@ -39,13 +39,13 @@ Public Class uUsers
     Private Sub cmd_Add_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_Add.Click
         Try
             Dim obj As New Dialogs.UserEditForm
-            obj.IsEdit(False)
+            obj.NewMode = False
             If obj.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
             Dim Results = AppUtilities.Database.Execute( _
                 "INSERT INTO Erp_Users(Username, UserPass, [FullName]," & _
-                    "[Description]) VALUES ('" & Replace(obj.GetUsername(), "'", "''") & "'," & _
-                 "'" & MiraLio.Converts.GetMD5(obj.GetPassword()) & "'," & _
-                 "N'" & Replace(obj.GetFullName(), "'", "''") & "', N'" & Replace(obj.GetDescription(), "'", "''") & "')")
+                    "[Description]) VALUES ('" & Replace(obj.U, "'", "''") & "'," & _
+                 "'" & MiraLio.Converts.GetMD5(obj.P) & "'," & _
+                 "N'" & Replace(obj.FN, "'", "''") & "', N'" & Replace(obj.GC, "'", "''") & "')")
             LoadUsers()
 
         Catch ex As Exception
@@ -57,21 +57,21 @@ Public Class uUsers
         Try
             If lv_Users.SelectedItems.Count = 0 Then Exit Sub
             Dim objFrmUser As New Dialogs.UserEditForm
-            objFrmUser.IsEdit(True)
-            objFrmUser.SelectedUser(MiraLio.Converts.ToInt(lv_Users.SelectedItems(0).SubItems(4).Text, 0))
+            objFrmUser.NewMode = True
+            objFrmUser.User_ID = MiraLio.Converts.ToInt(lv_Users.SelectedItems(0).SubItems(4).Text, 0)
             If objFrmUser.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
-            If objFrmUser.GetPassword().Length >= 6 Then
+            If objFrmUser.P.Length >= 6 Then
                 Dim Results = AppUtilities.Database.Execute( _
-                               "UPDATE Erp_Users SET UserPass='" & MiraLio.Converts.GetMD5(objFrmUser.GetPassword()) & "'," & _
-                                "[FullName] = N'" & Replace(objFrmUser.GetFullName(), "'", "''") & "'," & _
-                                "[Description] = N'" & Replace(objFrmUser.GetDescription(), "'", "''") & "' " & _
-                                "WHERE ID = " & CStr(objFrmUser.SelectedUser()))
+                               "UPDATE Erp_Users SET UserPass='" & MiraLio.Converts.GetMD5(objFrmUser.P) & "'," & _
+                                "[FullName] = N'" & Replace(objFrmUser.FN, "'", "''") & "'," & _
+                                "[Description] = N'" & Replace(objFrmUser.GC, "'", "''") & "' " & _
+                                "WHERE ID = " & CStr(objFrmUser.User_ID))
             Else
                 Dim Results = AppUtilities.Database.Execute( _
                               "UPDATE Erp_Users SET " & _
-                               "[FullName] = N'" & Replace(objFrmUser.GetFullName(), "'", "''") & "'," & _
-                               "[Description] = N'" & Replace(objFrmUser.GetDescription(), "'", "''") & "' " & _
-                               "WHERE ID = " & CStr(objFrmUser.SelectedUser()))
+                               "[FullName] = N'" & Replace(objFrmUser.FN, "'", "''") & "'," & _
+                               "[Description] = N'" & Replace(objFrmUser.GC, "'", "''") & "' " & _
+                               "WHERE ID = " & CStr(objFrmUser.User_ID))
             End If
 
             LoadUsers()

@@ -37,6 +37,31 @@ Friend Module AppUtilities
     Friend ExtraNames As New Generic.List(Of String)
 
     ''' <summary>
+    ''' The users table of the users screen and its columns
+    ''' </summary>
+    Friend Const TBL_CLOUDUSERS As String = "Erp_Users"
+    Friend Const USRCOL_USERID As String = "ID"
+    Friend Const USRCOL_NAME As String = "Username"
+    Friend Const USRCOL_FULLNAME As String = "FullName"
+
+    ''' <summary>
+    ''' Keys of a folder's rights in a user's FolderPrivileges.ini
+    ''' </summary>
+    Friend Const PRIVCOL_READ As String = "Read"
+    Friend Const PRIVCOL_WRITE As String = "Write"
+    Friend Const PRIVCOL_CREATE_FILE As String = "CreateFile"
+    Friend Const PRIVCOL_REMOVE As String = "Remove"
+
+    ''' <summary>
+    ''' Root of the users' storage, one folder per username
+    ''' </summary>
+    Friend ReadOnly Property STF_PATH() As String
+        Get
+            Return DataDirectory() & "Users\"
+        End Get
+    End Property
+
+    ''' <summary>
     ''' The application settings
     ''' </summary>
     Friend SettingsStore As New MiraLio.ZendariaData.StringHash("")
@@ -354,8 +379,8 @@ Friend Module AppUtilities
 
                 Try
                     ' The copy's name is the source file name followed by the FixDateTime
-                    ' timestamp and ".klf".
-                    FileCopy(File, DataDirectory() & "LogPackets\" & name & "" & EDT.mDateTime.FixDateTime(Now) & ".klf")
+                    ' timestamp and ".lpkg", the 5-character extension that PruneBackups looks for.
+                    FileCopy(File, DataDirectory() & "LogPackets\" & name & "" & EDT.mDateTime.FixDateTime(Now) & ".lpkg")
                     'Remove old files from the LogPacket directory so that it is below 50MB
                     PruneBackups()
                     Exit Do

@@ -106,7 +106,7 @@ Friend Class FolderAccessDialog
             If Me.GetTrimmedPath() = "" Then
                 MsgBox("Please select a store path!", MsgBoxStyle.Exclamation)
                 Exit Sub
-            ElseIf Not IO.Directory.Exists(Me.GetTrimmedPath()) AndAlso MsgBox("Notice..." & vbNewLine & vbNewLine & "Selected path no exists... Continue anyway?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) <> MsgBoxResult.No Then
+            ElseIf Not IO.Directory.Exists(Me.GetTrimmedPath()) AndAlso MsgBox("Notice..." & vbNewLine & vbNewLine & "Selected path no exists... Continue anyway?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 Exit Sub
             End If
             Me.DialogResult = Windows.Forms.DialogResult.OK

@@ -1,4 +1,4 @@
-Namespace k
+Namespace Dialogs
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class UserEditForm
     Inherits System.Windows.Forms.Form

@@ -1,4 +1,4 @@
-Namespace k
+Namespace Dialogs
 Friend Class UserEditForm
     ' temp var for custom Properties 
     Private mNewMode As Boolean = False
@@ -16,10 +16,10 @@ Friend Class UserEditForm
             mNewMode = value
             ' Caption and username box state follow the mode, so set it before the form is shown.
             If mNewMode Then
-                Me.Text = "Thêm tài khoản mới"
+                Me.Text = "Sửa tài khoản"
                 Me.txt_Username.Enabled = False
             Else
-                Me.Text = "Sửa tài khoản"
+                Me.Text = "Thêm tài khoản mới"
                 Me.txt_Username.Enabled = True
             End If
 
@@ -150,14 +150,13 @@ Friend Class UserEditForm
         Try
             If User_ID <= 0 Then Return False
 
-            ' The filter is built from the id, e.g. "ID=7".
-            Dim row() As DataRow = App.Core.AppUtilities.Database.GetDataRows("ID=" & User_ID)
+            Dim row() As DataRow = App.Core.AppUtilities.Database.GetDataRows("SELECT * FROM Erp_Users WHERE ID = " & User_ID)
             If row Is Nothing Then Return False
             If row.Length > 0 Then
                 With row(0)
                     Me.U = MiraLio.Converts.ToStr(.Item("Username"), "")
                     Me.FN = MiraLio.Converts.ToStr(.Item("FullName"), "")
-                    Me.GC = MiraLio.Converts.ToStr(.Item("GhiChu"), "")
+                    Me.GC = MiraLio.Converts.ToStr(.Item("Description"), "")
                 End With
                 txt_CurPassword.Text = ""
             End If
