@@ -66,6 +66,7 @@ Public Class UsersScreenTests
                                         Assert.Equal("lan", dialog.U)
                                         Assert.Equal("Kế toán", dialog.GC)
                                         Assert.False(dialog.txt_Username.Enabled)
+                                        Assert.Equal("Sửa tài khoản", dialog.Text)
                                         dialog.FN = "Trần Lan"
                                         dialog.cmd_OK.PerformClick()
                                     End Sub, Sub() screen.cmd_Edit.PerformClick())
