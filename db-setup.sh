@@ -1,11 +1,11 @@
 #!/usr/bin/env bash
-# Starts MariaDB on this machine (socket only) when it isn't running, and creates the database
+# Starts MariaDB on this machine (socket and loopback only) when it isn't running, creates the database
 # `app`, its user and the App's tables (002_App/src/Database/schema.sql). Run as root.
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
 if ! mysqladmin -uroot status >/dev/null 2>&1; then
     mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld
-    (mysqld_safe --skip-networking >/tmp/mysqld.log 2>&1 &)
+    (mysqld_safe --bind-address=127.0.0.1 >/tmp/mysqld.log 2>&1 &)
     for i in $(seq 60); do mysqladmin -uroot status >/dev/null 2>&1 && break; sleep 1; done
 fi
 mysql -uroot <<SQL
