@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts MariaDB on this machine (socket and loopback only) when it isn't running, creates the database
-# `app`, its user and the App's tables (002_App/src/Database/schema.sql). Run as root.
+# `app`, its user and the App's tables (002_App/src/Database/schema.sql), and puts the server in
+# sql_mode MSSQL so that it takes the code's T-SQL. Run as root.
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
 if ! mysqladmin -uroot status >/dev/null 2>&1; then
@@ -12,5 +13,6 @@ mysql -uroot <<SQL
 CREATE DATABASE IF NOT EXISTS app CHARACTER SET utf8mb4;
 CREATE USER IF NOT EXISTS 'app'@'localhost' IDENTIFIED BY 'app';
 GRANT ALL ON app.* TO 'app'@'localhost';
+SET GLOBAL sql_mode = 'MSSQL';
 SQL
 mysql -uroot app < "$here/002_App/src/Database/schema.sql"

@@ -31,12 +31,12 @@ Public Class UsersScreenTests
 
     <Fact>
     Public Sub ListShowsTheUsers()
-        Dim id As Integer = AddUser("lan", "", "Trần Thị Lan", "Kế toán")
+        Dim id As Integer = AddUser("lan", "", "Nguyễn Thị Ngọc Mới", "Bộ phận mới")
         AddUser("minh", "", "Lê Minh", "")
         host.Show()
         Assert.Equal({"lan", "minh"}, ListedNames())
         Dim first As ListViewItem = screen.lv_Users.Items(0)
-        Assert.Equal({"1", "lan", "Trần Thị Lan", "Kế toán", CStr(id)}, first.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).ToArray())
+        Assert.Equal({"1", "lan", "Nguyễn Thị Ngọc Mới", "Bộ phận mới", CStr(id)}, first.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).ToArray())
     End Sub
 
     <Fact>
@@ -59,7 +59,7 @@ Public Class UsersScreenTests
 
     <Fact>
     Public Sub EditLoadsTheUserAndKeepsThePasswordUnlessANewOneIsGiven()
-        AddUser("lan", "oldhash", "Lan", "Kế toán")
+        AddUser("lan", "oldhash", "Nguyễn Thị Ngọc Mới", "Kế toán")
         host.Show()
         SelectUser("lan")
         WithDialog(Of UserEditForm)(Sub(dialog)
@@ -67,10 +67,11 @@ Public Class UsersScreenTests
                                         Assert.Equal("Kế toán", dialog.GC)
                                         Assert.False(dialog.txt_Username.Enabled)
                                         Assert.Equal("Sửa tài khoản", dialog.Text)
-                                        dialog.FN = "Trần Lan"
+                                        dialog.GC = "Bộ phận mới"
                                         dialog.cmd_OK.PerformClick()
                                     End Sub, Sub() screen.cmd_Edit.PerformClick())
-        Assert.Equal("Trần Lan", StoredUser("lan")("FullName"))
+        Assert.Equal("Nguyễn Thị Ngọc Mới", StoredUser("lan")("FullName"))
+        Assert.Equal("Bộ phận mới", StoredUser("lan")("Description"))
         Assert.Equal("oldhash", StoredUser("lan")("UserPass"))
 
         SelectUser("lan")

@@ -1,9 +1,9 @@
-Imports System.Data.Odbc
+Imports MySqlConnector
 Imports System.Text.RegularExpressions
 
 Namespace ZendariaServer
 ''' <summary>
-''' Database access over ODBC, with the connection string of the setting ConnectionString. New SQL
+''' Database access through MySqlConnector, with the connection string of the setting ConnectionString. New SQL
 ''' passes its values as ? parameters. A failure is logged and gives Nothing (Execute: -1).
 ''' </summary>
 Friend Class MyADO
@@ -30,7 +30,7 @@ Friend Class MyADO
                 If Not IO.File.Exists(ini.Groups(1).Value) Then Return New DataRow() {}
                 Return ReadIni(ini.Groups(1).Value).Select(ini.Groups(2).Value)
             End If
-            Using cn As OdbcConnection = Open(), cmd As OdbcCommand = NewCommand(cn, sql, args), adapter As New OdbcDataAdapter(cmd)
+            Using cn As MySqlConnection = Open(), cmd As MySqlCommand = NewCommand(cn, sql, args), adapter As New MySqlDataAdapter(cmd)
                 Dim table As New DataTable
                 adapter.Fill(table)
                 Return table.Select()
@@ -58,7 +58,7 @@ Friend Class MyADO
             ' The server here is MariaDB, which refuses T-SQL's DELETE without FROM; the command
             ' is sent with the FROM added, which T-SQL takes as well.
             sql = DeleteWithoutFrom.Replace(sql, "DELETE FROM ", 1)
-            Using cn As OdbcConnection = Open(), cmd As OdbcCommand = NewCommand(cn, sql, args)
+            Using cn As MySqlConnection = Open(), cmd As MySqlCommand = NewCommand(cn, sql, args)
                 Return cmd.ExecuteNonQuery()
             End Using
         Catch ex As Exception
@@ -67,14 +67,14 @@ Friend Class MyADO
         End Try
     End Function
 
-    Private Shared Function Open() As OdbcConnection
-        Dim cn As New OdbcConnection(App.Core.AppUtilities.SettingsStore.Item("ConnectionString", "", True))
+    Private Shared Function Open() As MySqlConnection
+        Dim cn As New MySqlConnection(App.Core.AppUtilities.SettingsStore.Item("ConnectionString", "", True))
         cn.Open()
         Return cn
     End Function
 
-    Private Shared Function NewCommand(ByVal cn As OdbcConnection, ByVal sql As String, ByVal args() As Object) As OdbcCommand
-        Dim cmd As New OdbcCommand(sql, cn)
+    Private Shared Function NewCommand(ByVal cn As MySqlConnection, ByVal sql As String, ByVal args() As Object) As MySqlCommand
+        Dim cmd As New MySqlCommand(sql, cn)
         For Each arg As Object In args
             cmd.Parameters.AddWithValue("?", arg)
         Next
