@@ -30,6 +30,10 @@ Public Class AppUtilitiesTests
             Assert.True(AppUtilities.SaveTextFile(file, text, True, "khóa"))
             Assert.Equal(text, AppUtilities.LoadTextFile(file, True, "khóa"))
             Assert.NotEqual(text, AppUtilities.LoadTextFile(file, True))
+            Dim saved() As Byte = IO.File.ReadAllBytes(file)
+            Using writer As New IO.FileStream(file, IO.FileMode.Open, IO.FileAccess.Write, IO.FileShare.Read)
+                Assert.Equal(saved, App.Data.DataCodec.ReadAllBytesFrom(file))
+            End Using
         Finally
             IO.File.Delete(file)
         End Try

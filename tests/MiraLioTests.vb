@@ -15,6 +15,7 @@ Public Class MiraLioTests
             Assert.Equal(mDateTime.MinDate, bad)
         Next
         Assert.Equal("09:05:03", mDateTime.Time2Str(New Date(2026, 1, 1, 9, 5, 3)))
+        Assert.Equal("", mDateTime.Date2Str(""))
     End Sub
 
     <Theory>
@@ -32,6 +33,7 @@ Public Class MiraLioTests
         Call New Random(7).NextBytes(data)
         Dim packed() As Byte = CompressFuns.CompressByte(data, "khóa")
         Assert.NotEqual(CompressFuns.CompressByte(data), packed)
+        Assert.Equal(data, CompressFuns.DecompressByte(packed, "khóa"))
         Assert.Equal(data, CompressFuns.DecompressByte(packed, "khóa"))
         Assert.Null(CompressFuns.DecompressByte(Nothing))
     End Sub

@@ -36,7 +36,7 @@ Friend Module EnCryptFunctions
             If Password = "" Then Return b
             If b Is Nothing Then Return Nothing
             If b.Length < 255 Then Return b
-            Dim bs() As Byte = b
+            Dim bs() As Byte = CType(b.Clone(), Byte())
             Dim bPass() As Byte = System.Text.Encoding.UTF8.GetBytes(Password)
             Dim i As Integer
             For i = (bPass.Length - 1) To 0 Step -1

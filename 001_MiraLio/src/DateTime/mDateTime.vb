@@ -18,7 +18,7 @@ Namespace DateTime
             ' VB string comparison treats Nothing as "", so a null argument also takes this
             ' branch.
             If DateStr = "" Then
-                Date2Str = False
+                Date2Str = ""
             Else
                 ' The text must be a 14-digit yyyyMMddHHmmss stamp. Any other length becomes
                 ' MinDate, and MinDate is what gets formatted.

@@ -94,7 +94,14 @@ Friend Module DataCodec
 
             ' An empty original gives a size of 0 and an empty array.
             ReDim result(FileLen - 1I)
-            gs.Read(result, 0, FileLen)
+            ' One Read may return fewer bytes than asked, so reading goes on until FileLen bytes
+            ' came or the stream ends.
+            Dim done As Integer = 0I
+            Do While done < FileLen
+                Dim count As Integer = gs.Read(result, done, FileLen - done)
+                If count = 0I Then Exit Do
+                done += count
+            Loop
             gs.Dispose()
             ms.Dispose()
 
@@ -116,14 +123,17 @@ Friend Module DataCodec
     Friend Function ReadAllBytesFrom(ByVal FilePath As String) As Byte()
         Try
             Dim data As Byte()
-            Dim stream As New FileStream(FilePath, FileMode.Open)
-            Dim reader As New BinaryReader(stream)
-            ' CInt throws for files larger than Integer.MaxValue bytes, which returns Nothing.
-            Dim length As Integer = CInt(FileLen(FilePath))
-            data = reader.ReadBytes(length)
-            stream.Close()
-            reader.Close()
-            Return data
+            ' Read access that lets others go on writing, so read-only files and files open for
+            ' writing can be read.
+            Using stream As New FileStream(FilePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                Dim reader As New BinaryReader(stream)
+                ' CInt throws for files larger than Integer.MaxValue bytes, which returns Nothing.
+                Dim length As Integer = CInt(FileLen(FilePath))
+                data = reader.ReadBytes(length)
+                stream.Close()
+                reader.Close()
+                Return data
+            End Using
         Catch ex As Exception
             t.ErrorLogger.HandleError(ex, "")
             Return Nothing
@@ -140,13 +150,14 @@ Friend Module DataCodec
         Try
             ' FileMode.Create truncates an existing file. Nothing contents throws and returns
             ' False.
-            Dim stream As New FileStream(FilePath, FileMode.Create)
-            Dim writer As New BinaryWriter(stream)
-            ' Writes the raw bytes with no length prefix.
-            writer.Write(contents)
-            writer.Close()
-            stream.Close()
-            Return True
+            Using stream As New FileStream(FilePath, FileMode.Create)
+                Dim writer As New BinaryWriter(stream)
+                ' Writes the raw bytes with no length prefix.
+                writer.Write(contents)
+                writer.Close()
+                stream.Close()
+                Return True
+            End Using
         Catch ex As Exception
             t.ErrorLogger.HandleError(ex, "")
             Return False

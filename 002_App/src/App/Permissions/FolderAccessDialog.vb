@@ -93,9 +93,10 @@ Friend Class FolderAccessDialog
 
     Private Sub Select_Folder(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_SelectPath.Click
         Try
-            Dim fbd As New FolderBrowserDialog
-            If Not fbd.ShowDialog(Me) = DialogResult.OK Then Exit Sub
-            txt_Path.Text = fbd.SelectedPath
+            Using fbd As New FolderBrowserDialog
+                If Not fbd.ShowDialog(Me) = DialogResult.OK Then Exit Sub
+                txt_Path.Text = fbd.SelectedPath
+            End Using
         Catch ex As Exception
 
         End Try
