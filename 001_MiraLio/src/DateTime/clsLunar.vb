@@ -27,17 +27,6 @@ Namespace DateTime
         End Class
 
         ''' <summary>
-        ''' Holds a solar date.
-        ''' </summary>
-        Public Class FakeDate
-            Private ReadOnly mDate As Date
-
-            Public Sub New(ByVal d As Date)
-                mDate = d
-            End Sub
-        End Class
-
-        ''' <summary>
         ''' The lunar date of a solar day, in the time zone given as hours east of UTC.
         ''' </summary>
         Public Function GetAllLunarInfo(ByVal Day As Integer, ByVal Month As Integer, ByVal Year As Integer, ByVal TimeZone As Double) As AllLunarInfo

@@ -34,18 +34,18 @@ Namespace DateTime
         ''' Builds day, separator, month, "/", year. Day and month get a prefix only when they have
         ''' one digit; the year is never padded.
         ''' </summary>
-        Private Function _ToDateStr(ByVal DateStr As Date) As String
+        Private Function _ToDateStr(ByVal D As Date) As String
             Dim sOU As Integer
             Dim sY, sM, sD As String
             Dim sa(4) As String
             Dim boo As Boolean
 
             Try
-                sOU = DateStr.Day
+                sOU = D.Day
                 sD = sOU.ToString
-                sOU = DateStr.Month
+                sOU = D.Month
                 sM = sOU.ToString
-                sOU = DateStr.Year  '年數
+                sOU = D.Year  '年數
                 sY = sOU.ToString
 
                 boo = sD.Length = 1
@@ -107,41 +107,40 @@ Namespace DateTime
         End Function
 
         ''' <summary>
-        ''' Always 24-hour HH:mm:ss; for example, hour 9, minute 5, second 3 gives "09:05:03". Here
-        ''' sY, sM and sD hold second, minute and hour.
+        ''' Always 24-hour HH:mm:ss; for example, hour 9, minute 5, second 3 gives "09:05:03".
         ''' </summary>
-        Private Function _ToTimeStr(ByVal DateStr As Date) As String
+        Private Function _ToTimeStr(ByVal D As Date) As String
             Dim sOU As Integer
-            Dim sY, sM, sD As String
+            Dim sS, sM, sH As String
             Dim sa(4) As String
             Dim boo As Boolean
 
             Try
-                sOU = DateStr.Second
+                sOU = D.Second
 
-                sY = sOU.ToString
+                sS = sOU.ToString
 
-                sOU = DateStr.Minute
+                sOU = D.Minute
 
                 sM = sOU.ToString
 
-                sOU = DateStr.Hour
-                sD = sOU.ToString
+                sOU = D.Hour
+                sH = sOU.ToString
 
-                boo = sY.Length = 1
-                If boo Then sY = "0" & sY
+                boo = sS.Length = 1
+                If boo Then sS = "0" & sS
 
                 boo = sM.Length = 1
                 If boo Then sM = "0" & sM
 
-                boo = sD.Length = 1
-                If boo Then sD = "0" & sD
+                boo = sH.Length = 1
+                If boo Then sH = "0" & sH
 
-                sa(0) = sD
+                sa(0) = sH
                 sa(1) = ":"
                 sa(2) = sM
                 sa(3) = ":"
-                sa(4) = sY
+                sa(4) = sS
 
                 _ToTimeStr = String.Concat(sa)
             Catch ex As Exception
@@ -206,7 +205,7 @@ Namespace DateTime
                     dateS = d.Month & dateS
 
                     ' At this point dateS is the month plus a two-character day, so length 3 means
-                    ' a one-digit month. This relies on the prefix at 174 making the day two
+                    ' a one-digit month. This relies on the prefix above making the day two
                     ' characters.
                     tmp = dateS.Length = 3
 
@@ -447,7 +446,6 @@ Namespace DateTime
 
             Try
                 Dim dd As New clsLunar
-                Dim newd = New clsLunar.FakeDate(d)
 
                 ' Arguments go in day, month, year order.
                 lunarDateTimeInfo = dd.GetAllLunarInfo(d.Day, d.Month, d.Year, 7)
