@@ -16,9 +16,9 @@ Public Class DialogTests
     <InlineData(True, "lan", "", "", True)>
     Public Sub UserEditFormKeepsABadEntryOpen(ByVal editing As Boolean, ByVal name As String, ByVal pass As String, ByVal again As String, ByVal accepted As Boolean)
         Using dialog As New UserEditForm
-            dialog.NewMode = editing
-            dialog.U = name
-            dialog.P = pass
+            dialog.EditMode = editing
+            dialog.Username = name
+            dialog.Password = pass
             dialog.RePass = again
             dialog.Show()
             If accepted Then

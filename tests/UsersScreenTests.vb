@@ -43,10 +43,10 @@ Public Class UsersScreenTests
     Public Sub AddWritesTheUserWithAnMD5Password()
         host.Show()
         WithDialog(Of UserEditForm)(Sub(dialog)
-                                        dialog.U = "hoa"
-                                        dialog.FN = "Phạm Hoa"
-                                        dialog.GC = "Mua hàng"
-                                        dialog.P = "secret1"
+                                        dialog.Username = "hoa"
+                                        dialog.FullName = "Phạm Hoa"
+                                        dialog.Description = "Mua hàng"
+                                        dialog.Password = "secret1"
                                         dialog.RePass = "secret1"
                                         dialog.cmd_OK.PerformClick()
                                     End Sub, Sub() screen.cmd_Add.PerformClick())
@@ -63,11 +63,11 @@ Public Class UsersScreenTests
         host.Show()
         SelectUser("lan")
         WithDialog(Of UserEditForm)(Sub(dialog)
-                                        Assert.Equal("lan", dialog.U)
-                                        Assert.Equal("Kế toán", dialog.GC)
+                                        Assert.Equal("lan", dialog.Username)
+                                        Assert.Equal("Kế toán", dialog.Description)
                                         Assert.False(dialog.txt_Username.Enabled)
                                         Assert.Equal("Sửa tài khoản", dialog.Text)
-                                        dialog.GC = "Bộ phận mới"
+                                        dialog.Description = "Bộ phận mới"
                                         dialog.cmd_OK.PerformClick()
                                     End Sub, Sub() screen.cmd_Edit.PerformClick())
         Assert.Equal("Nguyễn Thị Ngọc Mới", StoredUser("lan")("FullName"))
@@ -76,7 +76,7 @@ Public Class UsersScreenTests
 
         SelectUser("lan")
         WithDialog(Of UserEditForm)(Sub(dialog)
-                                        dialog.P = "newpass"
+                                        dialog.Password = "newpass"
                                         dialog.RePass = "newpass"
                                         dialog.cmd_OK.PerformClick()
                                     End Sub, Sub() screen.cmd_Edit.PerformClick())
@@ -104,7 +104,7 @@ Public Class UsersScreenTests
         SelectUser("lan")
         Dim caption As String = Nothing
         Dim listed As String() = Nothing
-        WithDialog(Of PasswordForm)(Sub(dialog)
+        WithDialog(Of ConnectionLogForm)(Sub(dialog)
                                         caption = dialog.Text
                                         listed = dialog.lv_Logs.Items.Cast(Of ListViewItem).Select(Function(item) item.SubItems(1).Text).ToArray()
                                         dialog.Close()

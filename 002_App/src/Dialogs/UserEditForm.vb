@@ -1,21 +1,21 @@
 Namespace Dialogs
 Friend Class UserEditForm
     ' temp var for custom Properties 
-    Private mNewMode As Boolean = False
+    Private mEditMode As Boolean = False
     ''' <summary>
     ''' -1 means no account; loadData skips ids &lt;= 0.
     ''' </summary>
     Private mUser_ID As Integer = -1
 
 
-    Public Property NewMode() As Boolean
+    Public Property EditMode() As Boolean
         Get
-            Return mNewMode
+            Return mEditMode
         End Get
         Set(value As Boolean)
-            mNewMode = value
+            mEditMode = value
             ' Caption and username box state follow the mode, so set it before the form is shown.
-            If mNewMode Then
+            If mEditMode Then
                 Me.Text = "Sửa tài khoản"
                 Me.txt_Username.Enabled = False
             Else
@@ -37,9 +37,9 @@ Friend Class UserEditForm
     End Property
 
     ''' <summary>
-    ''' Username(u)
+    ''' Username
     ''' </summary>
-    Public Property U As String
+    Public Property Username As String
         Get
             ' Trims and lowercases, so "  Admin " reads back as "admin" before it is validated.
             Return txt_Username.Text.Trim.ToLower.Replace("[script]", "")
@@ -52,7 +52,7 @@ Friend Class UserEditForm
     ''' <summary>
     ''' Họ tên
     ''' </summary>
-    Public Property FN As String
+    Public Property FullName As String
         Get
             Return txt_Fullname.Text.Trim.Replace("[script]", "")
         End Get
@@ -64,7 +64,7 @@ Friend Class UserEditForm
     ''' <summary>
     ''' Mật khẩu nhập mới
     ''' </summary>
-    Public Property P As String
+    Public Property Password As String
         Get
             Return txt_Password.Text
         End Get
@@ -88,7 +88,7 @@ Friend Class UserEditForm
     ''' <summary>
     ''' Ghi chú
     ''' </summary>
-    Public Property GC As String
+    Public Property Description As String
         Get
             Return txt_GhiChu.Text.Replace("[script]", "")
         End Get
@@ -110,10 +110,10 @@ Friend Class UserEditForm
         If str.Contains("[script]") Then Return False
 
         ' kt all a->z, 0->9 
-        Dim isLoozaN As Integer = 97 ' a
-        Dim isLoozaX As Integer = 122 ' z
-        Dim isNumbeN As Integer = 48 ' 0
-        Dim isNumbeX As Integer = 57 ' 9
+        Dim firstLetter As Integer = 97 ' a
+        Dim lastLetter As Integer = 122 ' z
+        Dim firstDigit As Integer = 48 ' 0
+        Dim lastDigit As Integer = 57 ' 9
 
         Dim d As Integer
         For d = 0 To str.Length - 1
@@ -122,9 +122,9 @@ Friend Class UserEditForm
             ' The char becomes its UTF-16 code, compared with the ASCII ranges 97–122 and 48–57
             ' below.
             Dim KiTu As Integer = Convert.ToInt32(str(d)) ' thu chuyển thành integer
-            If KiTu >= isLoozaN And KiTu <= isLoozaX Then ' a->z
+            If KiTu >= firstLetter And KiTu <= lastLetter Then ' a->z
                 isAlpha = True
-            ElseIf KiTu >= isNumbeN And KiTu <= isNumbeX Then  ' 0->9
+            ElseIf KiTu >= firstDigit And KiTu <= lastDigit Then  ' 0->9
                 isAlpha = True
             ElseIf str(d) = "_" Then  ' _
                 isAlpha = True
@@ -154,14 +154,13 @@ Friend Class UserEditForm
             If row Is Nothing Then Return False
             If row.Length > 0 Then
                 With row(0)
-                    Me.U = MiraLio.Converts.ToStr(.Item("Username"), "")
-                    Me.FN = MiraLio.Converts.ToStr(.Item("FullName"), "")
-                    Me.GC = MiraLio.Converts.ToStr(.Item("Description"), "")
+                    Me.Username = MiraLio.Converts.ToStr(.Item("Username"), "")
+                    Me.FullName = MiraLio.Converts.ToStr(.Item("FullName"), "")
+                    Me.Description = MiraLio.Converts.ToStr(.Item("Description"), "")
                 End With
                 txt_CurPassword.Text = ""
             End If
 
-            ' Qualified with System because this form's own GC property shadows the GC class here.
             System.GC.SuppressFinalize(row)
             loadData = True
         Catch ex As Exception
@@ -171,10 +170,10 @@ Friend Class UserEditForm
 
     End Function
 
-    Private Sub Users1(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UserEditForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Any exception here is ignored, so the form still opens.
         Try
-            If NewMode Then
+            If EditMode Then
                 If User_ID > 0 Then
                     loadData()
                 End If
@@ -187,23 +186,23 @@ Friend Class UserEditForm
     Private Sub cmd_OK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmd_OK.Click
         Try
             ' kiểm tra username
-            If Not isUserName(U) Then
+            If Not isUserName(Username) Then
                 MsgBox("Tên đăng nhập chỉ chứa các ký tự (a->z) và (0->9)", MsgBoxStyle.Exclamation)
                 Exit Sub
             End If
 
             ' In this mode the password is optional; if either box is filled, both need at least 6
             ' chars and must match, e.g. "abc123"/"abc123" passes, "abc12" fails.
-            If NewMode Then
-                If P <> "" Or RePass <> "" Then
+            If EditMode Then
+                If Password <> "" Or RePass <> "" Then
                     ' Nếu có nhập thì kiểm tra password 
-                    If P.Length < 6 Or RePass.Length < 6 Then
+                    If Password.Length < 6 Or RePass.Length < 6 Then
                         MsgBox("Mật khẩu mới tối thiểu phải có 6 ký tự", MsgBoxStyle.Exclamation)
                         Exit Sub
                     End If
 
                     ' kiểm tra ký tự khớp nhau hay không
-                    If P <> RePass Then
+                    If Password <> RePass Then
                         MsgBox("Nhập lại mật khẩu mới bị sai, hãy nhập lại!", MsgBoxStyle.Exclamation)
                         Exit Sub
                     End If
@@ -211,13 +210,13 @@ Friend Class UserEditForm
             Else
 
                 ' In this mode only emptiness and matching are checked.
-                If P = "" Then
+                If Password = "" Then
                     MsgBox("Mật khẩu mới chưa được nhập, phải có tối thiếu 6 ký tự", MsgBoxStyle.Exclamation)
                     Exit Sub
                 End If
 
 
-                If P <> RePass Then
+                If Password <> RePass Then
                     MsgBox("Nhập lại mật khẩu mới bị sai, hãy nhập lại!", MsgBoxStyle.Exclamation)
                     Exit Sub
                 End If

@@ -39,13 +39,13 @@ Public Class uUsers
     Private Sub cmd_Add_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_Add.Click
         Try
             Dim obj As New Dialogs.UserEditForm
-            obj.NewMode = False
+            obj.EditMode = False
             If obj.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
-            Dim Results = AppUtilities.Database.Execute( _
+            AppUtilities.Database.Execute( _
                 "INSERT INTO Erp_Users(Username, UserPass, [FullName]," & _
-                    "[Description]) VALUES ('" & Replace(obj.U, "'", "''") & "'," & _
-                 "'" & MiraLio.Converts.GetMD5(obj.P) & "'," & _
-                 "N'" & Replace(obj.FN, "'", "''") & "', N'" & Replace(obj.GC, "'", "''") & "')")
+                    "[Description]) VALUES ('" & Replace(obj.Username, "'", "''") & "'," & _
+                 "'" & MiraLio.Converts.GetMD5(obj.Password) & "'," & _
+                 "N'" & Replace(obj.FullName, "'", "''") & "', N'" & Replace(obj.Description, "'", "''") & "')")
             LoadUsers()
 
         Catch ex As Exception
@@ -57,20 +57,20 @@ Public Class uUsers
         Try
             If lv_Users.SelectedItems.Count = 0 Then Exit Sub
             Dim objFrmUser As New Dialogs.UserEditForm
-            objFrmUser.NewMode = True
+            objFrmUser.EditMode = True
             objFrmUser.User_ID = MiraLio.Converts.ToInt(lv_Users.SelectedItems(0).SubItems(4).Text, 0)
             If objFrmUser.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
-            If objFrmUser.P.Length >= 6 Then
-                Dim Results = AppUtilities.Database.Execute( _
-                               "UPDATE Erp_Users SET UserPass='" & MiraLio.Converts.GetMD5(objFrmUser.P) & "'," & _
-                                "[FullName] = N'" & Replace(objFrmUser.FN, "'", "''") & "'," & _
-                                "[Description] = N'" & Replace(objFrmUser.GC, "'", "''") & "' " & _
+            If objFrmUser.Password.Length >= 6 Then
+                AppUtilities.Database.Execute( _
+                               "UPDATE Erp_Users SET UserPass='" & MiraLio.Converts.GetMD5(objFrmUser.Password) & "'," & _
+                                "[FullName] = N'" & Replace(objFrmUser.FullName, "'", "''") & "'," & _
+                                "[Description] = N'" & Replace(objFrmUser.Description, "'", "''") & "' " & _
                                 "WHERE ID = " & CStr(objFrmUser.User_ID))
             Else
-                Dim Results = AppUtilities.Database.Execute( _
+                AppUtilities.Database.Execute( _
                               "UPDATE Erp_Users SET " & _
-                               "[FullName] = N'" & Replace(objFrmUser.FN, "'", "''") & "'," & _
-                               "[Description] = N'" & Replace(objFrmUser.GC, "'", "''") & "' " & _
+                               "[FullName] = N'" & Replace(objFrmUser.FullName, "'", "''") & "'," & _
+                               "[Description] = N'" & Replace(objFrmUser.Description, "'", "''") & "' " & _
                                "WHERE ID = " & CStr(objFrmUser.User_ID))
             End If
 
@@ -128,7 +128,7 @@ Public Class uUsers
     Private Sub cmd_NhatKyKetNoi_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmd_NhatKyKetNoi.Click
         Try
             If lv_Users.SelectedItems.Count = 0 Then Exit Sub
-            Dim FrmView As New Dialogs.PasswordForm
+            Dim FrmView As New Dialogs.ConnectionLogForm
             FrmView.Username(lv_Users.SelectedItems(0).SubItems(1).Text)
             FrmView.ShowDialog(Me)
         Catch ex As Exception

@@ -1,6 +1,6 @@
 Namespace Dialogs
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class PasswordForm
+Partial Class ConnectionLogForm
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -50,7 +50,7 @@ Partial Class PasswordForm
         Me.Col_Description.Text = "Diễn giải"
         Me.Col_Description.Width = 272
         '
-        'PasswordForm
+        'ConnectionLogForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -58,7 +58,7 @@ Partial Class PasswordForm
         Me.Controls.Add(Me.lv_Logs)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.Name = "PasswordForm"
+        Me.Name = "ConnectionLogForm"
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent

@@ -2,7 +2,7 @@ Namespace Dialogs
 ''' <summary>
 ''' Shows a user's connection log from Erp_UserLogs, newest first.
 ''' </summary>
-Friend Class PasswordForm
+Friend Class ConnectionLogForm
 
     Private mUsername As String = ""
 
@@ -23,7 +23,7 @@ Friend Class PasswordForm
                 lv_Logs.Items.Add(MiraLio.Converts.ToStr(row("LogTime"), "")).SubItems.Add(MiraLio.Converts.ToStr(row("Description"), ""))
             Next
         Catch ex As Exception
-            t.ErrorLogger.Write(ex, "PasswordForm->LoadLogs()")
+            t.ErrorLogger.Write(ex, "ConnectionLogForm->LoadLogs()")
         End Try
     End Sub
 
