@@ -12,14 +12,14 @@ Public Class AppUtilitiesTests
             IO.File.WriteAllText(cfg, "Url = a=b" & vbNewLine & "no separator" & vbNewLine & "StatusServerPort = 9000")
             Assert.True(AppUtilities.LoadSettings())
             Assert.Equal("a=b", AppUtilities.SettingsStore.Item("url", "", True))
-            Assert.Equal(9000, AppUtilities.StoredVersion)
+            Assert.Equal(9000, AppUtilities.StatusServerPort)
             IO.File.Delete(cfg)
             Assert.False(AppUtilities.LoadSettings())
         Finally
             IO.File.WriteAllText(cfg, original)
             AppUtilities.LoadSettings()
         End Try
-        Assert.Equal(7162, AppUtilities.StoredVersion)
+        Assert.Equal(7162, AppUtilities.StatusServerPort)
     End Sub
 
     <Fact>
@@ -92,12 +92,12 @@ Public Class AppUtilitiesTests
         Try
             AppUtilities.Connections.Clear()
             AppUtilities.Connections.AddRange({
-                New g.AppDomainObject With {.Appname = "a", .Instancename = "1", .Sender = connected(0)},
-                New g.AppDomainObject With {.Appname = "a", .Instancename = "1", .Sender = connected(1)},
-                New g.AppDomainObject With {.Appname = "a", .Instancename = "2", .Sender = connected(2)},
-                New g.AppDomainObject With {.Appname = "b", .Instancename = "1", .Sender = connected(3), .IsDead = True},
-                New g.AppDomainObject With {.Appname = "c", .Instancename = "1"},
-                New g.AppDomainObject With {.Appname = "d", .Instancename = "1", .Sender = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)},
+                New AppDomainObject With {.Appname = "a", .Instancename = "1", .Sender = connected(0)},
+                New AppDomainObject With {.Appname = "a", .Instancename = "1", .Sender = connected(1)},
+                New AppDomainObject With {.Appname = "a", .Instancename = "2", .Sender = connected(2)},
+                New AppDomainObject With {.Appname = "b", .Instancename = "1", .Sender = connected(3), .IsDead = True},
+                New AppDomainObject With {.Appname = "c", .Instancename = "1"},
+                New AppDomainObject With {.Appname = "d", .Instancename = "1", .Sender = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)},
                 Nothing})
             Assert.Equal(2, AppUtilities.ActiveConnectionCount)
         Finally

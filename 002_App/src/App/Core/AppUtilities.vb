@@ -27,12 +27,12 @@ Friend Module AppUtilities
     ''' <summary>
     ''' Current status port
     ''' </summary>
-    Friend StoredVersion As Integer = 7162I
+    Friend StatusServerPort As Integer = 7162I
 
     ''' <summary>
     ''' AppDomains are stored here
     ''' </summary>
-    Friend Connections As New Generic.List(Of g.AppDomainObject)
+    Friend Connections As New Generic.List(Of AppDomainObject)
 
     Friend ExtraNames As New Generic.List(Of String)
 
@@ -90,7 +90,7 @@ Friend Module AppUtilities
                 Return result
             End If
 
-            For Each item As g.AppDomainObject In Connections
+            For Each item As AppDomainObject In Connections
                 If item IsNot Nothing Then
                     ' An entry counts only when it is alive, has a Sender, and that Sender is
                     ' connected; any missing link skips it.
@@ -424,7 +424,7 @@ Friend Module AppUtilities
 
         Try
 
-            ' A missing file returns False and leaves SettingsStore and StoredVersion unchanged.
+            ' A missing file returns False and leaves SettingsStore and StatusServerPort unchanged.
             If System.IO.File.Exists(DataDirectory() & "Application.cfg") = False Then
                 Return False
             End If
@@ -457,8 +457,8 @@ Friend Module AppUtilities
 
             'Only read out this value in this version
             If SettingsStore.ContainsKey("StatusServerPort") Then
-                ' StoredVersion keeps its default 7162 unless the file sets StatusServerPort.
-                StoredVersion = MiraLio.Converts.ToInt(SettingsStore.Item("StatusServerPort", "", True), 0)
+                ' StatusServerPort keeps its default 7162 unless the file sets StatusServerPort.
+                StatusServerPort = MiraLio.Converts.ToInt(SettingsStore.Item("StatusServerPort", "", True), 0)
             End If
 
             Return True

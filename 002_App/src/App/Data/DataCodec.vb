@@ -87,7 +87,7 @@ Friend Module DataCodec
             ms.Position = ms.Length - 5
             ms.Read(lengthBytes, 0I, 4I)
 
-            Dim FileLen As Integer = BitConverter.ToInt32(lengthBytes, CInt(0I))
+            Dim FileLen As Integer = BitConverter.ToInt32(lengthBytes, 0I)
 
             'Read the file
             ms.Position = 0 'Restart the stream

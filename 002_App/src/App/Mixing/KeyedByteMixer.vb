@@ -44,7 +44,7 @@ Friend Module KeyedByteMixer
                 ' more bytes than the data, or index i goes out of range, which logs and returns
                 ' Nothing.
                 keyBytes(i) = CByte(keyBytes(i) Mod data.Length)
-                Swap(data(i), data(CInt(keyBytes(i))))
+                Swap(data(i), data(keyBytes(i)))
             Next
             Return data
         Catch ex As Exception
@@ -79,7 +79,7 @@ Friend Module KeyedByteMixer
             ' here.
             For i = keyBytes.Length - 1 To 0 Step -1
                 keyBytes(i) = CByte(keyBytes(i) Mod data.Length)
-                Swap(data(i), data(CInt(keyBytes(i))))
+                Swap(data(i), data(keyBytes(i)))
             Next
             Return data
         Catch ex As Exception

@@ -1,4 +1,4 @@
-Namespace g
+Namespace App.Core
 ''' <summary>
 ''' A registered application instance and the socket it is connected through.
 ''' </summary>
