@@ -179,9 +179,9 @@ Friend Module AppUtilities
     ''' Reads a file content as string
     ''' </summary>
     ''' <param name="FileName">Filename</param>
-    ''' <param name="IsComressed">The file is compressed</param>
+    ''' <param name="IsCompressed">The file is compressed</param>
     ''' <returns>String</returns>
-    Friend Function LoadTextFile(ByVal FileName As String, ByVal IsComressed As Boolean, Optional ByVal CompressionKey As String = "") As String
+    Friend Function LoadTextFile(ByVal FileName As String, ByVal IsCompressed As Boolean, Optional ByVal CompressionKey As String = "") As String
         Try
             ' A missing file returns an empty string, the same result as a read failure.
             If Not System.IO.File.Exists(FileName) Then
@@ -189,7 +189,7 @@ Friend Module AppUtilities
             End If
 
             Dim data As Byte() = System.IO.File.ReadAllBytes(FileName)
-            If IsComressed Then
+            If IsCompressed Then
                 ' The key must match the one given to SaveTextFile. Decompress returns Nothing on
                 ' failure without logging; GetString then throws, which is logged below and yields
                 ' an empty string.
@@ -214,10 +214,10 @@ Friend Module AppUtilities
         Dim MaxSize As Long = 50 * 1024 * 1024 '50MB
         Dim MaxFilesForOnePacket As Integer = 10
         Dim Dirs() As String
-        Dim app As String
+        Dim groupKey As String
         Dim Filename As String
         Dim i As Integer
-        Dim Spaze As Integer
+        Dim KeptFiles As Integer
         Dim CurrentSize As Long
 
         Try
@@ -239,7 +239,7 @@ Friend Module AppUtilities
 
             'Sort the results to get logfiles grouped in the correct order
             Array.Sort(Of String)(Dirs)
-            app = ""
+            groupKey = ""
             ' The sorted list is walked backwards, so within each group the files that sort last
             ' are counted first and kept.
             For i = Dirs.Length - 1 To 0 Step -1
@@ -249,22 +249,22 @@ Friend Module AppUtilities
                 Filename = Filename.Substring(0, Filename.Length - 19)
 
                 'Examine 50MB size usage or too many files
-                If Filename = app Then
+                If Filename = groupKey Then
                     ' Size keeps accumulating for renamed files too, so once a group passes the
                     ' limit it stays past it for the rest of that group.
                     CurrentSize += FileLen(Dirs(i))
                     ' A file is set aside only when the group is past 50MB and more than 10 files
                     ' are already kept. Example: fifteen 5MB files; the eleventh reaches 55MB with
                     ' 10 kept, so it stays; files 12 to 15 are renamed.
-                    If CurrentSize > MaxSize And Spaze > MaxFilesForOnePacket Then
+                    If CurrentSize > MaxSize And KeptFiles > MaxFilesForOnePacket Then
                         Rename(Dirs(i), Dirs(i) & ".skipped")
                     Else
-                        Spaze += 1
+                        KeptFiles += 1
                     End If
                 Else
                     CurrentSize = FileLen(Dirs(i))
-                    app = Filename
-                    Spaze = 1
+                    groupKey = Filename
+                    KeptFiles = 1
                 End If
             Next
 

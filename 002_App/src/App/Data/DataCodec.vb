@@ -199,17 +199,17 @@ Friend Module DataCodec
     ''' <summary>
     ''' Decompress byte array to string
     ''' </summary>
-    ''' <param name="Base64String">Byte array to be decompressed</param>
+    ''' <param name="input">Byte array to be decompressed</param>
     ''' <param name="CompressionKey">Key to deobfuscate</param>
     ''' <param name="Encoder">Which text encoder should be used</param>
     ''' <returns>String</returns>
-    Friend Function DecodeBytesToText(ByVal Base64String As Byte(), ByVal CompressionKey As String, ByVal Encoder As System.Text.Encoding) As String
-        If Base64String Is Nothing Then
+    Friend Function DecodeBytesToText(ByVal input As Byte(), ByVal CompressionKey As String, ByVal Encoder As System.Text.Encoding) As String
+        If input Is Nothing Then
             Return ""
         End If
         Try
 
-            Dim data As Byte() = Base64String
+            Dim data As Byte() = input
             If CompressionKey <> "" Then
                 data = App.Mixing.KeyedByteMixer.UnmixBytes(data, CompressionKey)
             End If

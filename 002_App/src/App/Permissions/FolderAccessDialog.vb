@@ -38,8 +38,8 @@ Friend Class FolderAccessDialog
     ''' Value order must match the designer's column order: UserID, Username, FullName, Read, Write,
     ''' CreateFolder, RemoveFolder.
     ''' </summary>
-    Private Function FillData(ByVal column0 As Integer, ByVal column1 As String, ByVal column2 As String, ByVal column3 As Boolean, ByVal column4 As Boolean, ByVal column5 As Boolean, ByVal column6 As Boolean) As Object()
-        Return New Object() {column0, column1, column2, column3, column4, column5, column6}
+    Private Function FillData(ByVal userId As Integer, ByVal username As String, ByVal fullName As String, ByVal canRead As Boolean, ByVal canWrite As Boolean, ByVal canCreate As Boolean, ByVal canRemove As Boolean) As Object()
+        Return New Object() {userId, username, fullName, canRead, canWrite, canCreate, canRemove}
     End Function
 
 #End Region
@@ -66,15 +66,15 @@ Friend Class FolderAccessDialog
             If AppUtilities.Database Is Nothing Then Return False
             Dim USERS_TABLE() As System.Data.DataRow = AppUtilities.Database.GetDataRows("SELECT * FROM " & TBL_CLOUDUSERS)
             If USERS_TABLE Is Nothing Then Return False
-            Dim AddNewFolderPrivileges As System.Data.DataRow
+            Dim privileges As System.Data.DataRow
             For Each DR As System.Data.DataRow In USERS_TABLE
                 ' Quotes are doubled so a path containing ' stays inside the literal. No matching
                 ' row gives all four rights False.
-                AddNewFolderPrivileges = AppUtilities.Database.GetDataRow("SELECT * FROM " & STF_PATH & DR.Item(USRCOL_NAME) & "\Cloud\FolderPrivileges.ini WHERE File='" & Replace(Me.GetTrimmedPath(), "'", "''") & "'")
-                If AddNewFolderPrivileges Is Nothing Then
+                privileges = AppUtilities.Database.GetDataRow("SELECT * FROM " & STF_PATH & DR.Item(USRCOL_NAME) & "\Cloud\FolderPrivileges.ini WHERE File='" & Replace(Me.GetTrimmedPath(), "'", "''") & "'")
+                If privileges Is Nothing Then
                     Me.DataGridView1.Rows.Add(FillData(DR.Item(USRCOL_USERID), DR.Item(USRCOL_NAME), DR.Item(USRCOL_FULLNAME), False, False, False, False))
                 Else
-                    Me.DataGridView1.Rows.Add(FillData(DR.Item(USRCOL_USERID), DR.Item(USRCOL_NAME), DR.Item(USRCOL_FULLNAME), CBool(AddNewFolderPrivileges.Item(PRIVCOL_READ)), CBool(AddNewFolderPrivileges.Item(PRIVCOL_WRITE)), CBool(AddNewFolderPrivileges.Item(PRIVCOL_CREATE_FILE)), CBool(AddNewFolderPrivileges.Item(PRIVCOL_REMOVE))))
+                    Me.DataGridView1.Rows.Add(FillData(DR.Item(USRCOL_USERID), DR.Item(USRCOL_NAME), DR.Item(USRCOL_FULLNAME), CBool(privileges.Item(PRIVCOL_READ)), CBool(privileges.Item(PRIVCOL_WRITE)), CBool(privileges.Item(PRIVCOL_CREATE_FILE)), CBool(privileges.Item(PRIVCOL_REMOVE))))
 
                 End If
                 DR = Nothing
