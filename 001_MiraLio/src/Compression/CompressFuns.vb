@@ -56,9 +56,9 @@ Public Module CompressFuns
         Dim o() As Byte
         Dim s() As Byte
         Dim y As GZipStream
-        Dim as1 As MemoryStream
-        Dim sz() As Byte
-        Dim bm As Integer
+        Dim packed As MemoryStream
+        Dim sizeBytes() As Byte
+        Dim size As Integer
         ' Data is copied in 81920-byte chunks, and Math.Min keeps each read within the remaining
         ' count.
         Dim buf(81919) As Byte
@@ -77,37 +77,37 @@ Public Module CompressFuns
             If Not d = "" Then
                 o = EnCryptFunctions.ZendariaDecrypt(o, d)
             End If
-            as1 = New MemoryStream(o)
-            y = New GZipStream(as1, CompressionMode.Decompress, True)
-            ReDim sz(3)
+            packed = New MemoryStream(o)
+            y = New GZipStream(packed, CompressionMode.Decompress, True)
+            ReDim sizeBytes(3)
 
             ' The last four gzip bytes hold the input length mod 2^32, little-endian. CompressByt
             ' leaves one extra byte after them, which is why this reads at Length - 5. For
-            ' example, a 100000-byte original stores A0 86 01 00, so bm = 100000. Data shorter
+            ' example, a 100000-byte original stores A0 86 01 00, so size = 100000. Data shorter
             ' than 5 bytes makes the position negative and ends in the Catch.
-            as1.Position = (as1.Length - 5)
-            as1.Read(sz, 0, 4)
+            packed.Position = (packed.Length - 5)
+            packed.Read(sizeBytes, 0, 4)
 
-            bm = BitConverter.ToInt32(sz, 0)
+            size = BitConverter.ToInt32(sizeBytes, 0)
 
-            ' The gzip stream reads from as1's current position, so as1 must be rewound after the
-            ' size was peeked.
-            as1.Position = 0
+            ' The gzip stream reads from packed's current position, so packed must be rewound after
+            ' the size was peeked.
+            packed.Position = 0
 
             ' A stored size of 2 GiB or more reads as negative and yields Nothing.
-            If bm < 0 Then
+            If size < 0 Then
                 y.Dispose()
-                as1.Dispose()
+                packed.Dispose()
                 e = Nothing
                 Exit Try
             End If
 
             ms = New MemoryStream()
             total = 0
-            ' Reads stop at bm bytes or when the stream ends early, so the result is never longer
-            ' than the stored size but can be shorter. A bm of 0 gives an empty array.
-            Do While total < bm
-                n = y.Read(buf, 0, Math.Min(buf.Length, bm - total))
+            ' Reads stop at size bytes or when the stream ends early, so the result is never longer
+            ' than the stored size but can be shorter. A size of 0 gives an empty array.
+            Do While total < size
+                n = y.Read(buf, 0, Math.Min(buf.Length, size - total))
                 If n <= 0 Then Exit Do
                 ms.Write(buf, 0, n)
                 total += n
@@ -115,7 +115,7 @@ Public Module CompressFuns
             s = ms.ToArray()
             ms.Dispose()
             y.Dispose()
-            as1.Dispose()
+            packed.Dispose()
             e = s
             Exit Try
         Catch ex As Exception
