@@ -150,7 +150,7 @@ Friend Class UserEditForm
         Try
             If User_ID <= 0 Then Return False
 
-            Dim row() As DataRow = App.Core.AppUtilities.Database.GetDataRows("SELECT * FROM Erp_Users WHERE ID = " & User_ID)
+            Dim row() As DataRow = App.Core.AppUtilities.Database.GetDataRows("SELECT * FROM Erp_Users WHERE ID = ?", User_ID)
             If row Is Nothing Then Return False
             If row.Length > 0 Then
                 With row(0)
